@@ -15,10 +15,6 @@ Partial Public Class frmConnect
         Try
             SAVEFILELOCATION = TxtLocation.Text
             SAVEFILENAME = TxtName.Text
-            ' The typed location and name were captured into SAVEFILELOCATION and SAVEFILENAME
-            ' just above, because this line replaces the textbox text before it is saved to
-            ' settings.
-            TxtLocation.Text = SAVENEWFILE
             My.Settings.SiteServer = txtServer.Text
             My.Settings.User = txtUser.Text
             My.Settings.Location = TxtLocation.Text
@@ -56,15 +52,11 @@ Partial Public Class frmConnect
             My.Settings.ClientCount = CheckClient.Checked
             My.Settings.Debug = CheckDebug.Checked
 
-            ' The button is disabled while the worker runs because DoEvents keeps handling clicks,
-            ' and RunWorkerAsync on a busy worker throws InvalidOperationException.
-            BackgroundWorker1.RunWorkerAsync()
+            ' The work runs here on the UI thread, as two threads must not drive one window. The
+            ' button is disabled meanwhile because the Draw subs' DoEvents calls keep handling
+            ' clicks.
             butConnect.Enabled = False
-            ' This loop pumps messages until the worker finishes, so the ListBox progress lines
-            ' still repaint while this handler waits.
-            While (BackgroundWorker1.IsBusy)
-                Application.DoEvents()
-            End While
+            BackgroundWorker1_DoWork(BackgroundWorker1, Nothing)
             butConnect.Enabled = True
         Catch ex As Exception
             Trace.WriteLine("Error = " & ex.Message & ": " & My.Computer.Clock.LocalTime)
@@ -104,8 +96,8 @@ Partial Public Class frmConnect
             Dim RDPMode As Boolean
             ' The previous setting is kept in RDPMode before cross-thread checks are turned off.
             RDPMode = Control.CheckForIllegalCrossThreadCalls
-            ' With the check off, the background worker can read the checkboxes and add to
-            ' ListBox1 without an InvalidOperationException.
+            ' With the check off, no call on a control raises an InvalidOperationException for
+            ' the thread it comes from.
             Control.CheckForIllegalCrossThreadCalls = False
             ' TxtLocation gets SAVENEWFILE only when no location has been saved.
             If My.Settings.Location = "" Then
@@ -297,6 +289,7 @@ Partial Public Class frmConnect
             DrawBDP(SiteCode, SiteType, SiteServer, ParentSiteCode, SiteName, SiteVersion)
             DrawFSP(SiteCode, SiteType, SiteServer, ParentSiteCode, SiteName, SiteVersion)
             DrawSUP(SiteCode, SiteType, SiteServer, ParentSiteCode, SiteName, SiteVersion)
+            DrawDMP(SiteCode, SiteType, SiteServer, ParentSiteCode, SiteName, SiteVersion)
             DrawSMP(SiteCode, SiteType, SiteServer, ParentSiteCode, SiteName, SiteVersion)
             DrawSHV(SiteCode, SiteType, SiteServer, ParentSiteCode, SiteName, SiteVersion)
             DrawPSP(SiteCode, SiteType, SiteServer, ParentSiteCode, SiteName, SiteVersion)

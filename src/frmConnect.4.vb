@@ -66,6 +66,7 @@ Partial Public Class frmConnect
                             ' Int of the bound. With dblXLocation = 10, X is 1 through 10, and
                             ' positions change on every run.
                             vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                            vLayer = vExistingLayers.Item("SQL")
                             vLayer.Add(vServerShape, preserveMembers)
                             ' The label is the role, then the server name in upper case. For
                             ' example, sqlhost becomes "SQL" over "SQLHOST".
@@ -178,6 +179,7 @@ Partial Public Class frmConnect
                             ' This uses the same random placement as the other roles. Each
                             ' coordinate is a whole number from 1 up to the page bound.
                             vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                            vLayer = vExistingLayers.Item("MP")
                             vLayer.Add(vServerShape, preserveMembers)
                             vServerShape.Text = "MP" & Environment.NewLine & strServerName.ToUpper
 
@@ -281,6 +283,7 @@ Partial Public Class frmConnect
 
                                     vFlowChartMaster = vStencil.Masters("Fallback Status Point")
                                     vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                                    vLayer = vExistingLayers.Item("FSP")
                                     vLayer.Add(vServerShape, preserveMembers)
                                     vServerShape.Text = "FSP" & Environment.NewLine & strServerName.ToUpper
 
@@ -387,6 +390,7 @@ Partial Public Class frmConnect
 
                                     vFlowChartMaster = vStencil.Masters("Software Update Point")
                                     vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                                    vLayer = vExistingLayers.Item("SUP")
                                     vLayer.Add(vServerShape, preserveMembers)
                                     vServerShape.Text = "SUP" & Environment.NewLine & strServerName.ToUpper
 

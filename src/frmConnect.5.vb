@@ -376,5 +376,67 @@ JustContinue1:
 
     End Sub
 
+    ''' <summary>
+    ''' This draws Device Management Point shapes in the same way as DrawRP, but on the DMP layer.
+    ''' </summary>
+    Private Sub DrawDMP(ByVal SiteCode As String, ByVal SiteType As Integer, ByVal SiteServer As String, ByVal ParentSiteCode As String, ByVal SiteName As String, ByVal SiteVersion As String)
+        Try
+            If CheckDMP.Checked Then
+                vLayer = vExistingLayers.ItemU("DMP")
+                Dim strDMPQuery As String = Nothing
+                Dim strDMPType As String = Nothing
+                Dim strDMPName As String = Nothing
+                Dim strDMPRole As String = Nothing
+                Dim strDMPSiteCode As String = Nothing
+
+                Trace.WriteLine("   Searching for DMP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
+                ListBox1.Items.Add("   Searching for DMP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
+                strDMPQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & EscapeWqlString(SiteCode) & "' AND RoleName='SMS Device Management Point'"
+                Dim queryResults2 As IResultObject = connection.QueryProcessor.ExecuteQuery(strDMPQuery)
+                For Each resource As IResultObject In queryResults2
+                    strDMPType = resource("ResourceType").StringValue.ToString
+                    strDMPSiteCode = resource("SiteCode").StringValue.ToString
+                    strDMPName = resource("ServerName").StringValue.ToString
+                    strDMPRole = resource("RoleName").StringValue.ToString
+
+                    If CheckSeparateComponents.Checked Then
+
+                    Else
+                        If strDMPName = Nothing Then Continue For
+
+                        vFlowChartMaster = vStencil.Masters.Item("Device Management Point")
+                        vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                        vLayer = vExistingLayers.ItemU("DMP")
+                        vLayer.Add(vServerShape, preserveMembers)
+                        vServerShape.Text = "DMP" & Environment.NewLine & strDMPName.ToUpper
+                        vConnectorMaster = vStencil.Masters.Item("Dynamic Connector")
+                        vConnector = vApp.ActivePage.Drop(vConnectorMaster, 0, 0)
+                        vBeginCell = vConnector.Cells("BeginX")
+                        vBeginCell.GlueTo(vFromShape(SiteCount).Cells("AlignCenter"))
+                        vEndCell = vConnector.Cells("EndX")
+                        vEndCell.GlueTo(vServerShape.Cells("AlignCenter"))
+                        vConnector.SendToBack()
+                        vLayer = vExistingLayers.ItemU("Connector")
+                        vLayer.Add(vConnector, preserveMembers)
+
+                        Trace.WriteLine("   Added DMP to Visio : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
+                        ListBox1.Items.Add("   Added DMP to Visio : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
+                        ListBox1.SetSelected(ListBox1.Items.Count - 1, True)
+                        System.Windows.Forms.Application.DoEvents()
+
+                    End If
+                Next
+            End If
+
+        Catch ex As Exception
+            Trace.WriteLine("Error = " & ex.Message & ": " & My.Computer.Clock.LocalTime)
+            ListBox1.Items.Add("Error = " & ex.Message & ": " & My.Computer.Clock.LocalTime)
+            MsgBox("Error = " & ex.Message, MsgBoxStyle.Exclamation + vbOKOnly, "SMSMap 1.5.3")
+            If CheckDebug.Checked Then MessageBox.Show(ex.ToString)
+
+        End Try
+
+    End Sub
+
 
 End Class

@@ -75,6 +75,7 @@ Partial Public Class frmConnect
                         ' 1 up to the bound. With dblXLocation = 8, X is 1 to 8. Shapes are placed
                         ' at random and can overlap.
                         vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                        vLayer = vExistingLayers.ItemU("CAP")
                         vLayer.Add(vServerShape, preserveMembers)
                         ' The label is two lines: the role abbreviation, then the upper-cased
                         ' server name. For example, "CAP" and then "HOST1".
@@ -195,6 +196,7 @@ Partial Public Class frmConnect
 
                         vFlowChartMaster = vStencil.Masters.Item("Branch Distribution Point")
                         vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                        vLayer = vExistingLayers.ItemU("BDP")
                         vLayer.Add(vServerShape, preserveMembers)
                         vServerShape.Text = "BDP" & System.Environment.NewLine & CompFQDN.ToUpper
 
@@ -290,6 +292,7 @@ Partial Public Class frmConnect
 
                         vFlowChartMaster = vStencil.Masters.Item("System Health Validator")
                         vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                        vLayer = vExistingLayers.ItemU("SHV")
                         vLayer.Add(vServerShape, preserveMembers)
                         vServerShape.Text = "SHV" & System.Environment.NewLine & CompFQDN.ToUpper
 
@@ -386,6 +389,7 @@ Partial Public Class frmConnect
 
                         vFlowChartMaster = vStencil.Masters.Item("PXE Service Point")
                         vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                        vLayer = vExistingLayers.ItemU("PSP")
                         vLayer.Add(vServerShape, preserveMembers)
                         vServerShape.Text = "PSP" & System.Environment.NewLine & CompFQDN.ToUpper
 

@@ -61,6 +61,7 @@ Partial Public Class frmConnect
                     'create the flowchart shape
                     vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
 
+                    vLayer = vExistingLayers.ItemU("AIS")
                     vLayer.Add(vServerShape, preserveMembers)
                     vServerShape.Text = "AIS" & System.Environment.NewLine & ServerName.ToUpper()
 
@@ -77,8 +78,8 @@ Partial Public Class frmConnect
                     vEndCell.GlueTo(vServerShape.Cells("AlignCenter"))
                     ' This keeps connector lines from being drawn over the server and site shapes.
                     vConnector.SendToBack()
-                    ' From here on, vLayer refers to the Connector layer until the next call
-                    ' reassigns it.
+                    ' From here on, vLayer refers to the Connector layer until the next server
+                    ' sets it back to AIS.
                     vLayer = vExistingLayers.ItemU("Connector")
                     vLayer.Add(vConnector, preserveMembers)
 
@@ -146,6 +147,7 @@ Partial Public Class frmConnect
                     'create the flowchart shape
                     vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
 
+                    vLayer = vExistingLayers.ItemU("OOB")
                     vLayer.Add(vServerShape, preserveMembers)
                     vServerShape.Text = "OOB" & System.Environment.NewLine & ServerName.ToUpper()
 
@@ -216,6 +218,7 @@ Partial Public Class frmConnect
                     vFlowChartMaster = vStencil.Masters.Item("RS Point")
                     'create the flowchart shape
                     vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
+                    vLayer = vExistingLayers.ItemU("RS")
                     vLayer.Add(vServerShape, preserveMembers)
                     vServerShape.Text = "RS" & System.Environment.NewLine & ServerName.ToUpper()
 

@@ -8,8 +8,9 @@ Partial Public Class frmConnect
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Runs the whole job on the worker: connect, build the Visio drawing for the top-level site
-    ''' and its roles, save it, and optionally reopen it. Any exception is logged and shown. The
+    ''' Runs the whole job on the UI thread when Draw is clicked: connect, build the Visio drawing
+    ''' for the top-level site and its roles, save it, and optionally reopen it. Any exception is
+    ''' logged and shown. The
     ''' Finally block always reports completion and closes the form with Cancel, even after a
     ''' failure.
     ''' </summary>
@@ -202,6 +203,7 @@ Partial Public Class frmConnect
             DrawBDP(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
             DrawFSP(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
             DrawSUP(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
+            DrawDMP(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
             DrawSMP(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
             DrawSHV(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
             DrawPSP(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
