@@ -10,9 +10,8 @@ Partial Public Class frmConnect
     ''' <summary>
     ''' Runs the whole job on the UI thread when Draw is clicked: connect, build the Visio drawing
     ''' for the top-level site and its roles, save it, and optionally reopen it. Any exception is
-    ''' logged and shown. The
-    ''' Finally block always reports completion and closes the form with Cancel, even after a
-    ''' failure.
+    ''' logged and shown. The Finally block always reports completion and closes the form with
+    ''' Cancel, even after a failure.
     ''' </summary>
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
 

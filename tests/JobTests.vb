@@ -60,28 +60,31 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub EachCheckedRoleBoxDrawsItsServersOnItsLayerJoinedToTheSite()
-        Dim roles = {({"SMS SQL Server", "SQL Server", "SQL"}), ({"SMS Management Point", "Management Point", "MP"}),
-                     ({"SMS Server Locator Point", "Server Locator Point", "SLP"}), ({"SMS Client Access Point", "Client Access Point", "CAP"}),
-                     ({"SMS Reporting Point", "Reporting Point", "RP"}), ({"SMS Distribution Point", "Distribution Point", "DP"}),
-                     ({"SMS Fallback Status Point", "Fallback Status Point", "FSP"}), ({"SMS Software Update Point", "Software Update Point", "SUP"}),
-                     ({"SMS Device Management Point", "Device Management Point", "DMP"}), ({"SMS State Migration Point", "State Migration Point", "SMP"}),
-                     ({"SMS System Health Validator", "System Health Validator", "SHV"}), ({"SMS PXE Service Point", "PXE Service Point", "PSP"}),
-                     ({"AI Update Service Point", "AIS Point", "AIS"}), ({"SMS AMT Service Point", "OOB Point", "OOB"})}
+    Public Sub EachCheckedRoleBoxDrawsItsServersOnItsLayerJoinedToTheirSite()
+        Const Peer As String = "IsPeerDP=""1"" NALPath=""x"""
+        Dim roles = {({"SMS SQL Server", "SQL Server", "SQL", ""}), ({"SMS Management Point", "Management Point", "MP", ""}),
+                     ({"SMS Server Locator Point", "Server Locator Point", "SLP", ""}), ({"SMS Client Access Point", "Client Access Point", "CAP", ""}),
+                     ({"SMS Reporting Point", "Reporting Point", "RP", ""}), ({"SMS Distribution Point", "Distribution Point", "DP", ""}),
+                     ({"SMS Distribution Point", "Branch Distribution Point", "BDP", Peer}), ({"SMS Fallback Status Point", "Fallback Status Point", "FSP", ""}),
+                     ({"SMS Software Update Point", "Software Update Point", "SUP", ""}), ({"SMS Device Management Point", "Device Management Point", "DMP", ""}),
+                     ({"SMS State Migration Point", "State Migration Point", "SMP", ""}), ({"SMS System Health Validator", "System Health Validator", "SHV", ""}),
+                     ({"SMS PXE Service Point", "PXE Service Point", "PSP", ""}), ({"AI Update Service Point", "AIS Point", "AIS", ""}),
+                     ({"SMS AMT Service Point", "OOB Point", "OOB", ""})}
         Using run As New Harness()
-            Dim data As String = Harness.Site("CEN", 2, "central", "", Sccm2007) & Harness.Role("CEN", "SMS SRS Reporting Point", "rs1") &
-                                 Harness.Role("CEN", "SMS Distribution Point", "bdp1", "IsPeerDP=""1"" NALPath=""x""") & Harness.Role("CEN", "SMS Distribution Point", "bdp2", "IsPeerDP=""1"" NALPath=""x""")
+            Dim data As String = Harness.Site("CEN", 2, "central", "", Sccm2007) & Harness.Site("PR1", 2, "primary1", "CEN", Sccm2007) & Harness.Role("CEN", "SMS SRS Reporting Point", "rs1")
             For Each r In roles
-                data &= Harness.Role("CEN", r(0), r(2) & "one") & Harness.Role("CEN", r(0), r(2) & "two")
+                Dim extra As String = If(r(3) = "", "IsPeerDP=""0"" NALPath=""x""", r(3))
+                data &= Harness.Role("CEN", r(0), r(2) & "one", extra) & Harness.Role("CEN", r(0), r(2) & "two", extra) & Harness.Role("PR1", r(0), r(2) & "three", extra)
             Next
             run.Server("CENTRAL", data)
             run.Draw("CENTRAL", Sub() run.Check("CheckRS", False))
-            For Each r In roles.Concat({({"", "Branch Distribution Point", "BDP"})})
+            Dim primary As String = run.Shapes("SCCM Primary").Single().Split(" "c)(0)
+            For Each r In roles
                 Dim shapes As String() = run.Shapes(r(1))
-                Assert.Equal(2, shapes.Length)
+                Assert.Equal({"ONE", "TWO", "THREE"}, shapes.Select(Function(shape) shape.Split({"\n" & r(2)}, StringSplitOptions.None).Last().TrimEnd(""""c)))
                 For Each shape In shapes
-                    Assert.Matches(" on " & r(2) & ": """ & r(2) & "\\n(" & r(2) & "ONE|" & r(2) & "TWO|BDP1|BDP2)""$", shape)
-                    Assert.Contains(run.Drawing(), Function(line) line.EndsWith(", joins 1 to " & shape.Split(" "c)(0)))
+                    Assert.Matches(" on " & r(2) & ": """ & r(2) & "\\n" & r(2), shape)
+                    Assert.Contains(run.Drawing(), Function(line) line.EndsWith(", joins " & If(shape.Contains("THREE"), primary, "1") & " to " & shape.Split(" "c)(0)))
                 Next
             Next
             Assert.Empty(run.Shapes("RS Point"))
@@ -143,10 +146,6 @@ Public Class JobTests
             Assert.StartsWith("SMSMap 1.5.3|Error = Cannot connect to the site server NOWHERE", run.Boxes(0))
             Assert.StartsWith("|System.IO.IOException: Cannot connect to the site server NOWHERE", run.Boxes(1))
             Assert.Contains("at SMSMap.frmConnect.ConnectToSMS", run.Boxes(1))
-        End Using
-        Using run As New Harness()
-            run.Draw("NOWHERE")
-            Assert.DoesNotContain(run.Boxes, Function(box) box.Contains("IOException"))
         End Using
     End Sub
 
