@@ -21,7 +21,7 @@ Partial Public Class frmConnect
             Debug.AutoFlush = True
             Dim MapStream As Stream = Nothing
             If System.IO.File.Exists(My.Application.Info.Title & ".log") Then
-                MapStream = System.IO.File.OpenWrite(My.Application.Info.Title & ".log")
+                MapStream = System.IO.File.Open(My.Application.Info.Title & ".log", FileMode.Append)
             Else
                 MapStream = System.IO.File.Create(My.Application.Info.Title & ".log")
             End If

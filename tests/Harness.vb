@@ -64,7 +64,7 @@ Public Class Harness
 
     ''' <summary>Opens the window, types server, user, password and this folder as Location, and clicks Draw.</summary>
     Public Sub Draw(ByVal server As String, Optional ByVal setUp As Action = Nothing)
-        If Form Is Nothing Then Open()
+        If Form Is Nothing OrElse Form.IsDisposed Then Open()
         Control(Of TextBox)("txtServer").Text = server
         Control(Of TextBox)("txtUser").Text = "corp\admin"
         Control(Of TextBox)("txtPassword").Text = "secret"

@@ -116,13 +116,15 @@ Public Class JobTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub TheChosenLayoutRowIsWrittenIntoThePageCells()
+    <Theory>
+    <InlineData("RadioButton4", "8 = 2", "9 = 1", "10 = 1", "29 = 2")>
+    <InlineData("RadioButton6", "1 = -1", "8 = 6", "9 = 0", "10 = 2")>
+    Public Sub TheChosenLayoutRowIsWrittenIntoThePageCells(ByVal radio As String, ByVal ParamArray cells() As String)
         Using run As New Harness()
             run.Server("CENTRAL", Harness.Site("CEN", 2, "central", "", Sccm2007))
-            run.Draw("CENTRAL", Sub() run.Control(Of RadioButton)("RadioButton4").Select())
-            Assert.Equal({"PageLayout cell 8 = 2", "PageLayout cell 9 = 1", "PageLayout cell 10 = 1", "PageLayout cell 29 = 2"}, run.Drawing().Skip(1).Take(4))
-            Assert.True(CBool(Harness.Settings("Radio4")))
+            run.Draw("CENTRAL", Sub() run.Control(Of RadioButton)(radio).Select())
+            Assert.Equal(cells.Select(Function(cell) "PageLayout cell " & cell), run.Drawing().Skip(1).Take(4))
+            Assert.True(CBool(Harness.Settings(radio.Replace("Button", ""))))
         End Using
     End Sub
 
@@ -184,9 +186,11 @@ Public Class JobTests
     Public Sub AnErrorIsListedLoggedAndShownAndTheRunStillFinishes()
         Using run As New Harness()
             run.Draw("NOWHERE")
+            run.Draw("NOWHERE")
+            Assert.Equal(2, run.Log().Split({"Start: "}, StringSplitOptions.None).Length - 1)
             Assert.StartsWith("Error = Cannot connect to the site server NOWHERE", run.ListLines(2))
             Assert.Contains("Error = Cannot connect to the site server NOWHERE", run.Log())
-            Assert.Equal({"SMSMap 1.5.3|Error = Cannot connect to the site server NOWHERE, it does not answer", "SMSMap 1.5.3|PROCESS COMPLETED"}, run.Boxes)
+            Assert.Equal({"SMSMap 1.5.3|Error = Cannot connect to the site server NOWHERE, it does not answer", "SMSMap 1.5.3|PROCESS COMPLETED"}, run.Boxes.Skip(2))
             Assert.StartsWith("Finished", run.ListLines.Last())
             Assert.Null(run.Drawing())
         End Using
