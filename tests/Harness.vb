@@ -99,7 +99,7 @@ Public Class Harness
         Return File.ReadAllText(Directory.GetFiles(Folder, "*.log").Single())
     End Function
 
-    ''' <summary>The shapes of the drawing dropped from a master, e.g. "DP" label lines.</summary>
+    ''' <summary>The drawing's lines for the shapes dropped from the master named.</summary>
     Public Function Shapes(ByVal master As String) As String()
         Return Drawing().Where(Function(line) Regex.IsMatch(line, "^\d+ " & Regex.Escape(master) & " at ")).ToArray()
     End Function
