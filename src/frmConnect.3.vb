@@ -112,6 +112,12 @@ Partial Public Class frmConnect
             RadioButton4.Checked = My.Settings.Radio4
             RadioButton5.Checked = My.Settings.Radio5
             RadioButton6.Checked = My.Settings.Radio6
+            ' index1 follows the restored button, as the Enter handlers set it.
+            If RadioButton2.Checked Then index1 = 1
+            If RadioButton3.Checked Then index1 = 2
+            If RadioButton4.Checked Then index1 = 3
+            If RadioButton5.Checked Then index1 = 4
+            If RadioButton6.Checked Then index1 = 5
             CheckAIS.Checked = My.Settings.AIS
             CheckBDP.Checked = My.Settings.BDP
             CheckCAP.Checked = My.Settings.CAP
@@ -341,9 +347,9 @@ Partial Public Class frmConnect
             vLayer.Add(vToShape, preserveMembers)
             If CheckClient.Checked = True Then
                 ' The leading blank lines push the label down within the shape's text block.
-                vToShape.Text = System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & SiteCode.ToUpper & System.Environment.NewLine & SiteServer.ToUpper & System.Environment.NewLine & strSiteVersion & System.Environment.NewLine & "Total Resources = " & UserCount.ToString
+                vToShape.Text = System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & SiteCode.ToUpper & System.Environment.NewLine & SiteServer.ToUpper & System.Environment.NewLine & SiteVersion & System.Environment.NewLine & "Total Resources = " & UserCount.ToString
             Else
-                vToShape.Text = System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & SiteCode.ToUpper & System.Environment.NewLine & SiteServer.ToUpper & System.Environment.NewLine & strSiteVersion
+                vToShape.Text = System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & System.Environment.NewLine & SiteCode.ToUpper & System.Environment.NewLine & SiteServer.ToUpper & System.Environment.NewLine & SiteVersion
             End If
 
             ' While vFromShape is Nothing there is no parent shape, so no connector is drawn.

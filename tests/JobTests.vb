@@ -170,6 +170,8 @@ Public Class JobTests
             Assert.True(run.Control(Of RadioButton)("RadioButton2").Checked)
             Assert.False(run.Control(Of CheckBox)("CheckDMP").Checked)
             Assert.True(run.Control(Of CheckBox)("CheckClient").Checked)
+            run.Draw("CENTRAL")
+            Assert.Equal({"PageLayout cell 8 = 3", "PageLayout cell 9 = 22", "PageLayout cell 10 = 3", "PageLayout cell 29 = 2"}, run.Drawing().Skip(1).Take(4))
         End Using
     End Sub
 

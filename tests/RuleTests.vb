@@ -15,7 +15,7 @@ Public Class RuleTests
             run.Server("CENTRAL", data)
             run.Draw("CENTRAL")
             Assert.Single(run.Shapes("SCCM Primary Main"))
-            Assert.Contains("\nOLD\nOLD\n", run.Shapes("Primary Site").Single())
+            Assert.EndsWith("\nOLD\nOLD\nSMS 2003""", run.Shapes("Primary Site").Single())
             Assert.Contains("\nNEW\n", run.Shapes("SCCM Primary").Single())
             Dim drawn As String() = run.Drawing()
             Assert.Equal(newerRoles.Length, drawn.Count(Function(line) line.Contains("\nNEWROLE""")))
