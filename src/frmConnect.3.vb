@@ -258,9 +258,10 @@ Partial Public Class frmConnect
                 ' The recursion runs after DrawSite, so the child's shape is already at
                 ' vFromShape(SiteCount) when its own children glue connectors to it.
                 LevelSite(SiteCode, CShort(Depth + 1))
-                ' Clamps SiteCount to 0 before the decrement below.
+                ' Only a site that is not drawn, as the top site here, leaves SiteCount below 1:
+                ' it is raised to 1, so the decrement below leaves it at 0, never below.
                 If SiteCount < 1 Then
-                    SiteCount = 0
+                    SiteCount = 1
                     ReDim Preserve vFromShape(SiteCount + 5)
                 End If
                 ' Pops back to the parent's slot after the child's whole subtree, so the next
@@ -401,6 +402,13 @@ Partial Public Class frmConnect
             If CheckDebug.Checked = True Then
                 MessageBox.Show(ex.ToString)
             End If
+            ' LevelSite pops SiteCount after this site's children all the same, so the slot is
+            ' pushed here too: it holds the shape if it was dropped, else Nothing, and the children
+            ' then glue to no other site's shape.
+            SiteCount = SiteCount + 1
+            ReDim Preserve vFromShape(SiteCount + 5)
+            vFromShape(SiteCount) = vToShape
+            vToShape = Nothing
         End Try
     End Sub
 

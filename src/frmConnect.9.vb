@@ -15,9 +15,11 @@ Partial Public Class frmConnect
     ''' </summary>
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
 
-
+        ' Both listeners are taken off again in the Finally, so a later run adds its own only.
+        Dim ConsoleTRace As New TextWriterTraceListener(Console.Out)
+        Dim MapTRace As TextWriterTraceListener = Nothing
         Try
-            Debug.Listeners.Add(New TextWriterTraceListener(Console.Out))
+            Debug.Listeners.Add(ConsoleTRace)
             Debug.AutoFlush = True
             Dim MapStream As Stream = Nothing
             If System.IO.File.Exists(My.Application.Info.Title & ".log") Then
@@ -25,7 +27,7 @@ Partial Public Class frmConnect
             Else
                 MapStream = System.IO.File.Create(My.Application.Info.Title & ".log")
             End If
-            Dim MapTRace = New TextWriterTraceListener(MapStream)
+            MapTRace = New TextWriterTraceListener(MapStream)
             Trace.Listeners.Add(MapTRace)
             Trace.AutoFlush = True
             ' The blank line separates this run from earlier text in the log.
@@ -236,10 +238,18 @@ Partial Public Class frmConnect
             ListBox1.Items.Add("Error = " & ex.Message & ": " & My.Computer.Clock.LocalTime)
             MsgBox("Error = " & ex.Message, MsgBoxStyle.Exclamation, "SMSMap 1.5.3")
             If CheckDebug.Checked = True Then MessageBox.Show(ex.ToString)
+            ' The drawing instance is quit, so no hidden Visio is left running after a failure.
+            If vApp IsNot Nothing Then vApp.Quit()
         Finally
             ' This runs on both success and failure, so "PROCESS COMPLETED" also appears after an
             ' error.
             Trace.WriteLine("Finished : " & My.Computer.Clock.LocalTime)
+            ' The log is closed, so it is no longer held open once the run ends.
+            Debug.Listeners.Remove(ConsoleTRace)
+            If MapTRace IsNot Nothing Then
+                Trace.Listeners.Remove(MapTRace)
+                MapTRace.Close()
+            End If
 
             ListBox1.Items.Add("Finished : " & My.Computer.Clock.LocalTime)
             ListBox1.SetSelected((ListBox1.Items.Count - 1), True)

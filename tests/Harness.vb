@@ -31,7 +31,6 @@ Public Class Harness
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Form IsNot Nothing AndAlso Not Form.IsDisposed Then Form.Close()
-        Trace.Listeners.Clear()
         Environment.CurrentDirectory = Path.GetTempPath()
         Directory.Delete(Folder, True)
     End Sub
@@ -94,8 +93,6 @@ Public Class Harness
     End Function
 
     Public Function Log() As String
-        ' The program keeps its log open until it ends: close it as the end of the program does.
-        Trace.Close()
         Return File.ReadAllText(Directory.GetFiles(Folder, "*.log").Single())
     End Function
 

@@ -66,5 +66,14 @@ Public Class RuleTests
             Assert.Empty(run.Shapes("Device Management Point"))
             Assert.Single(run.Shapes("State Migration Point"))
         End Using
+        Using run As New Harness(stencilWithout:="Primary Site")
+            run.Server("CENTRAL", Harness.Site("CEN", 2, "central", "", "4.00.6487.2000") & Harness.Site("OLD", 2, "old", "CEN", "2.50.4160.2000") &
+                       Harness.Site("SEC", 1, "sec", "OLD", "2.50.4160.2000") & Harness.Site("PR2", 2, "primary2", "CEN", "4.00.6487.2000"))
+            run.Draw("CENTRAL")
+            Dim secondary As String = run.Shapes("Secondary Site").Single().Split(" "c)(0)
+            Dim primary As String = run.Shapes("SCCM Primary").Single().Split(" "c)(0)
+            Assert.DoesNotContain(run.Drawing(), Function(line) line.EndsWith(" to " & secondary))
+            Assert.Contains(run.Drawing(), Function(line) line.EndsWith("joins 1 to " & primary))
+        End Using
     End Sub
 End Class
