@@ -25,7 +25,7 @@ Partial Public Class frmConnect
         Dim CompSiteCode As String
         Dim CompRole As String
         Dim CompName As String
-        Dim WMIName As String
+        Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
         Try
@@ -35,7 +35,7 @@ Partial Public Class frmConnect
                 ' throws, and the catch below ends this role for the site.
                 vLayer = vExistingLayers.ItemU("CAP")
 
-                WMIName = vbNullString
+                WMIQuery = vbNullString
                 SMS_SiteQuery = Nothing
                 SMS_SiteObj = Nothing
                 CompType = vbNullString
@@ -51,8 +51,8 @@ Partial Public Class frmConnect
                 ' Backslashes are doubled before quotes are escaped. Reversing the order would
                 ' double the backslash added in front of each quote. For example, a\b becomes a\\b
                 ' and a'b becomes a\'b.
-                WMIName = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND RoleName='SMS Client Access Point'"
-                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIName)
+                WMIQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND RoleName='SMS Client Access Point'"
+                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIQuery)
 
                 ' An empty result leaves only the "Searching" line in the log.
                 For Each Result In SMS_SiteResults
@@ -147,12 +147,12 @@ Partial Public Class frmConnect
         Dim CompSiteCode As String
         Dim CompRole As String
         Dim CompName As String
-        Dim WMIName As String
+        Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
         Try
 
-            WMIName = vbNullString
+            WMIQuery = vbNullString
             SMS_SiteQuery = Nothing
             SMS_SiteObj = Nothing
             CompType = vbNullString
@@ -177,9 +177,9 @@ Partial Public Class frmConnect
                 ListBox1.Items.Add("   Searching for BDP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
 
                 ' IsPeerDP='1' limits distribution points to branch distribution points.
-                WMIName = "SELECT * FROM SMS_SystemResourceList WHERE RoleName='SMS Distribution Point' AND SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND IsPeerDP='1'"
+                WMIQuery = "SELECT * FROM SMS_SystemResourceList WHERE RoleName='SMS Distribution Point' AND SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND IsPeerDP='1'"
 
-                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIName)
+                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIQuery)
 
                 For Each Result In SMS_SiteResults
                     CompType = Result("ResourceType").StringValue.ToString()
@@ -248,12 +248,12 @@ Partial Public Class frmConnect
         Dim CompSiteCode As String
         Dim CompRole As String
         Dim CompName As String
-        Dim WMIName As String
+        Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
         Try
 
-            WMIName = vbNullString
+            WMIQuery = vbNullString
             SMS_SiteQuery = Nothing
             SMS_SiteObj = Nothing
             CompType = vbNullString
@@ -272,9 +272,9 @@ Partial Public Class frmConnect
                 Trace.WriteLine("   Searching for SHV : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for SHV : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
 
-                WMIName = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND RoleName='SMS System Health Validator'"
+                WMIQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND RoleName='SMS System Health Validator'"
 
-                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIName)
+                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIQuery)
 
                 For Each Result In SMS_SiteResults
                     CompType = Result("ResourceType").StringValue.ToString()
@@ -344,12 +344,12 @@ Partial Public Class frmConnect
         Dim CompSiteCode As String
         Dim CompRole As String
         Dim CompName As String
-        Dim WMIName As String
+        Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
         Try
 
-            WMIName = vbNullString
+            WMIQuery = vbNullString
             SMS_SiteQuery = Nothing
             SMS_SiteObj = Nothing
             CompType = vbNullString
@@ -371,8 +371,8 @@ Partial Public Class frmConnect
                 Trace.WriteLine("   Searching for PXE : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for PXE : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
 
-                WMIName = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND RoleName='SMS PXE Service Point'"
-                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIName)
+                WMIQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & Replace(Replace(SiteCode, "\", "\\"), "'", "\'") & "' AND RoleName='SMS PXE Service Point'"
+                SMS_SiteResults = connection.QueryProcessor.ExecuteQuery(WMIQuery)
 
                 For Each Result In SMS_SiteResults
                     CompType = Result("ResourceType").StringValue.ToString()

@@ -93,9 +93,10 @@ Partial Public Class frmConnect
 
     Private Sub frmConnect_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            Dim RDPMode As Boolean
-            ' The previous setting is kept in RDPMode before cross-thread checks are turned off.
-            RDPMode = Control.CheckForIllegalCrossThreadCalls
+            Dim previousCrossThreadCheck As Boolean
+            ' The previous setting is kept in previousCrossThreadCheck before cross-thread checks are
+            ' turned off.
+            previousCrossThreadCheck = Control.CheckForIllegalCrossThreadCalls
             ' With the check off, no call on a control raises an InvalidOperationException for
             ' the thread it comes from.
             Control.CheckForIllegalCrossThreadCalls = False
@@ -112,12 +113,12 @@ Partial Public Class frmConnect
             RadioButton4.Checked = My.Settings.Radio4
             RadioButton5.Checked = My.Settings.Radio5
             RadioButton6.Checked = My.Settings.Radio6
-            ' index1 follows the restored button, as the Enter handlers set it.
-            If RadioButton2.Checked Then index1 = 1
-            If RadioButton3.Checked Then index1 = 2
-            If RadioButton4.Checked Then index1 = 3
-            If RadioButton5.Checked Then index1 = 4
-            If RadioButton6.Checked Then index1 = 5
+            ' layoutIndex follows the restored button, as the Enter handlers set it.
+            If RadioButton2.Checked Then layoutIndex = 1
+            If RadioButton3.Checked Then layoutIndex = 2
+            If RadioButton4.Checked Then layoutIndex = 3
+            If RadioButton5.Checked Then layoutIndex = 4
+            If RadioButton6.Checked Then layoutIndex = 5
             CheckAIS.Checked = My.Settings.AIS
             CheckBDP.Checked = My.Settings.BDP
             CheckCAP.Checked = My.Settings.CAP
@@ -225,8 +226,7 @@ Partial Public Class frmConnect
             ' quotes are escaped, or the backslash added for each quote would be doubled too. A
             ' Nothing parent is queried as an empty code.
             Dim safeParent As String = If(Parent, "").Replace("\", "\\").Replace("'", "\'")
-            Dim temp As String = "SELECT * FROM SMS_Site where ReportingSiteCode='" & safeParent & "'"
-            Dim enumerator As IResultObject = connection.QueryProcessor.ExecuteQuery(temp)
+            Dim enumerator As IResultObject = connection.QueryProcessor.ExecuteQuery("SELECT * FROM SMS_Site where ReportingSiteCode='" & safeParent & "'")
 
             'Get each row (aka item/shape in Visio) from the parent site collection returned 
             'above and assign all the properties to new variables. This requires

@@ -16,10 +16,10 @@ Partial Public Class frmConnect
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
 
         ' Both listeners are taken off again in the Finally, so a later run adds its own only.
-        Dim ConsoleTRace As New TextWriterTraceListener(Console.Out)
-        Dim MapTRace As TextWriterTraceListener = Nothing
+        Dim ConsoleTrace As New TextWriterTraceListener(Console.Out)
+        Dim MapTrace As TextWriterTraceListener = Nothing
         Try
-            Debug.Listeners.Add(ConsoleTRace)
+            Debug.Listeners.Add(ConsoleTrace)
             Debug.AutoFlush = True
             Dim MapStream As Stream = Nothing
             If System.IO.File.Exists(My.Application.Info.Title & ".log") Then
@@ -27,8 +27,8 @@ Partial Public Class frmConnect
             Else
                 MapStream = System.IO.File.Create(My.Application.Info.Title & ".log")
             End If
-            MapTRace = New TextWriterTraceListener(MapStream)
-            Trace.Listeners.Add(MapTRace)
+            MapTrace = New TextWriterTraceListener(MapStream)
+            Trace.Listeners.Add(MapTrace)
             Trace.AutoFlush = True
             ' The blank line separates this run from earlier text in the log.
             Trace.WriteLine("")
@@ -80,14 +80,14 @@ Partial Public Class frmConnect
 
             Dim strSiteQuery As String
             ' An empty ReportingSiteCode selects sites that report to no other site, so this
-            ' returns the top of the hierarchy. If several match, SiteCode3 and FirstSite end up
+            ' returns the top of the hierarchy. If several match, TopSiteCode and FirstSite end up
             ' with the last one.
             strSiteQuery = "SELECT * FROM SMS_Site where ReportingSiteCode=''"
-            Dim privileges As IResultObject = connection.QueryProcessor.ExecuteQuery(strSiteQuery)
+            Dim topSites As IResultObject = connection.QueryProcessor.ExecuteQuery(strSiteQuery)
             ' Enumerate through the collection.
-            For Each Privilege As IResultObject In privileges
-                SiteCode3 = Privilege("SiteCode").StringValue.ToString()
-                FirstSite = SiteCode3
+            For Each topSite As IResultObject In topSites
+                TopSiteCode = topSite("SiteCode").StringValue.ToString()
+                FirstSite = TopSiteCode
             Next
             Dim strSiteCode, strSiteParentSiteCode, strSiteServerName, strSiteSiteName, strSiteReportingSiteCode As String
             ' This local shadows the field of the same name. The local holds the raw version from
@@ -108,18 +108,18 @@ Partial Public Class frmConnect
             ' The same query runs again, and this pass reads the full row for the first match
             ' only.
             strSiteQuery = "SELECT * FROM SMS_Site where ReportingSiteCode=''"
-            SiteCode3 = ""
-            privileges = connection.QueryProcessor.ExecuteQuery(strSiteQuery)
+            TopSiteCode = ""
+            topSites = connection.QueryProcessor.ExecuteQuery(strSiteQuery)
             ' Enumerate through the collection.
-            For Each Privilege As IResultObject In privileges
-                strSiteCode = Privilege("SiteCode").StringValue.ToString()
+            For Each topSite As IResultObject In topSites
+                strSiteCode = topSite("SiteCode").StringValue.ToString()
                 ' Type arrives as a string and is converted to Integer here. A non-numeric value
                 ' throws.
-                intSiteType = Privilege("Type").StringValue.ToString
-                strSiteServerName = Privilege("ServerName").StringValue.ToString
-                strSiteReportingSiteCode = Privilege("ReportingSiteCode").StringValue.ToString
-                strSiteSiteName = Privilege("SiteName").StringValue.ToString
-                strSiteVersion = Privilege("Version").StringValue.ToString
+                intSiteType = topSite("Type").StringValue.ToString
+                strSiteServerName = topSite("ServerName").StringValue.ToString
+                strSiteReportingSiteCode = topSite("ReportingSiteCode").StringValue.ToString
+                strSiteSiteName = topSite("SiteName").StringValue.ToString
+                strSiteVersion = topSite("Version").StringValue.ToString
                 ' Only the first top-level site is drawn. If the query returns no row,
                 ' strSiteVersion stays Nothing and the StartsWith check below throws, which the
                 ' Catch reports.
@@ -214,7 +214,7 @@ Partial Public Class frmConnect
             DrawFEPSRS(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
             DrawFEPDW(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
             DrawFEPRC(strSiteCode, intSiteType, strSiteServerName, strSiteReportingSiteCode, strSiteSiteName, Me.strSiteVersion)
-            LevelSite(SiteCode3, 1)
+            LevelSite(TopSiteCode, 1)
             Regroup()
             ' The folder and file name are joined by plain concatenation, so SAVEFILELOCATION must
             ' end with a path separator.
@@ -245,10 +245,10 @@ Partial Public Class frmConnect
             ' error.
             Trace.WriteLine("Finished : " & My.Computer.Clock.LocalTime)
             ' The log is closed, so it is no longer held open once the run ends.
-            Debug.Listeners.Remove(ConsoleTRace)
-            If MapTRace IsNot Nothing Then
-                Trace.Listeners.Remove(MapTRace)
-                MapTRace.Close()
+            Debug.Listeners.Remove(ConsoleTrace)
+            If MapTrace IsNot Nothing Then
+                Trace.Listeners.Remove(MapTrace)
+                MapTrace.Close()
             End If
 
             ListBox1.Items.Add("Finished : " & My.Computer.Clock.LocalTime)
@@ -262,8 +262,8 @@ Partial Public Class frmConnect
     End Sub
 
     ''' <summary>
-    ''' Each Enter handler makes its own button the only checked one and sets index1 to the button's
-    ''' position, from 0 for RadioButton1 to 5 for RadioButton6.
+    ''' Each Enter handler makes its own button the only checked one and sets layoutIndex to the
+    ''' button's position, from 0 for RadioButton1 to 5 for RadioButton6.
     ''' </summary>
     Private Sub RadioButton1_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton1.Enter
         RadioButton1.Checked = True
@@ -272,7 +272,7 @@ Partial Public Class frmConnect
         RadioButton4.Checked = False
         RadioButton5.Checked = False
         RadioButton6.Checked = False
-        index1 = 0
+        layoutIndex = 0
     End Sub
     Private Sub RadioButton2_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton2.Enter
         RadioButton1.Checked = False
@@ -281,7 +281,7 @@ Partial Public Class frmConnect
         RadioButton4.Checked = False
         RadioButton5.Checked = False
         RadioButton6.Checked = False
-        index1 = 1
+        layoutIndex = 1
     End Sub
     Private Sub RadioButton3_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton3.Enter
         RadioButton1.Checked = False
@@ -290,7 +290,7 @@ Partial Public Class frmConnect
         RadioButton4.Checked = False
         RadioButton5.Checked = False
         RadioButton6.Checked = False
-        index1 = 2
+        layoutIndex = 2
     End Sub
     Private Sub RadioButton4_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton4.Enter
         RadioButton1.Checked = False
@@ -299,7 +299,7 @@ Partial Public Class frmConnect
         RadioButton4.Checked = True
         RadioButton5.Checked = False
         RadioButton6.Checked = False
-        index1 = 3
+        layoutIndex = 3
     End Sub
     Private Sub RadioButton5_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton5.Enter
         RadioButton1.Checked = False
@@ -308,7 +308,7 @@ Partial Public Class frmConnect
         RadioButton4.Checked = False
         RadioButton5.Checked = True
         RadioButton6.Checked = False
-        index1 = 4
+        layoutIndex = 4
     End Sub
     Private Sub RadioButton6_Enter(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton6.Enter
         RadioButton1.Checked = False
@@ -317,7 +317,7 @@ Partial Public Class frmConnect
         RadioButton4.Checked = False
         RadioButton5.Checked = False
         RadioButton6.Checked = True
-        index1 = 5
+        layoutIndex = 5
     End Sub
 
 End Class

@@ -26,7 +26,7 @@ Partial Public Class frmConnect
                 Dim SmsProviderObj As New SmsNamedValuesDictionary
 
                 Dim resultObject As IResultObject = Nothing
-                Dim comp As String = Nothing
+                Dim FepDwServer As String = Nothing
                 ' SMS 2003 sites are skipped before any query is sent.
                 If SiteVersion = "SMS 2003" Then Return
 
@@ -37,23 +37,23 @@ Partial Public Class frmConnect
                 ' again.
                 resultObject = connection.QueryProcessor.ExecuteQuery("SELECT * FROM SMS_SCI_Configuration WHERE ItemName = 'SmsMapInformation' AND SiteCode = '" & SiteCode.Replace("\", "\\").Replace("'", "\'") & "'")
                 ' If several rows carry the key, the last one read wins.
-                For Each prov As IResultObject In resultObject
-                    If prov.EmbeddedProperties.ContainsKey("FepDataWarehouseSqlServer") Then
-                        comp = prov.EmbeddedProperties("FepDataWarehouseSqlServer")("Value1").StringValue
+                For Each resource As IResultObject In resultObject
+                    If resource.EmbeddedProperties.ContainsKey("FepDataWarehouseSqlServer") Then
+                        FepDwServer = resource.EmbeddedProperties("FepDataWarehouseSqlServer")("Value1").StringValue
                     End If
                 Next
-                If Not comp Is Nothing Then
+                If Not FepDwServer Is Nothing Then
                     ' With the separate-components option on, no FEPDW shape is drawn by this
                     ' method.
                     If CheckSeparateComponents.Checked = True Then Return
-                    If comp = Nothing Then Return
+                    If FepDwServer = Nothing Then Return
                     'Add FEPDW server
                     vFlowChartMaster = vStencil.Masters("FEPDW Point")
                     ' Rnd is in [0,1), so each coordinate is a whole number from 1 up to
                     ' Int(dblXLocation). For example, dblXLocation = 10 gives 1 to 10.
                     vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
                     vLayer.Add(vServerShape, preserveMembers)
-                    vServerShape.Text = "FEPDW" & Environment.NewLine & comp.ToUpper
+                    vServerShape.Text = "FEPDW" & Environment.NewLine & FepDwServer.ToUpper
 
                     'Add Connectors to each
                     vConnectorMaster = vStencil.Masters("Dynamic Connector")
@@ -105,27 +105,27 @@ Partial Public Class frmConnect
                 Dim SmsProviderObj As New SmsNamedValuesDictionary
 
                 Dim resultObject As IResultObject = Nothing
-                Dim comp As String = Nothing
+                Dim FepRcServer As String = Nothing
                 If SiteVersion = "SMS 2003" Then Return
 
                 Trace.WriteLine("   Searching for FEPRC : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for FEPRC : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 resultObject = connection.QueryProcessor.ExecuteQuery("SELECT * FROM SMS_SCI_Configuration WHERE ItemName = 'SmsMapInformation' AND SiteCode = '" & SiteCode.Replace("\", "\\").Replace("'", "\'") & "'")
-                For Each prov As IResultObject In resultObject
-                    If prov.EmbeddedProperties.ContainsKey("FepReportComponent") Then
-                        comp = prov.EmbeddedProperties("FepReportComponent")("Value1").StringValue
+                For Each resource As IResultObject In resultObject
+                    If resource.EmbeddedProperties.ContainsKey("FepReportComponent") Then
+                        FepRcServer = resource.EmbeddedProperties("FepReportComponent")("Value1").StringValue
                     End If
                 Next
-                If Not comp Is Nothing Then
+                If Not FepRcServer Is Nothing Then
                     ' With the separate-components option on, no FEPRC shape is drawn by this
                     ' method.
                     If CheckSeparateComponents.Checked = True Then Return
-                    If comp = Nothing Then Return
+                    If FepRcServer = Nothing Then Return
                     'Add FEPRC server
                     vFlowChartMaster = vStencil.Masters("FEPRC Point")
                     vServerShape = vApp.ActivePage.Drop(vFlowChartMaster, Int(dblXLocation * Rnd() + 1), Int(dblYLocation * Rnd() + 1))
                     vLayer.Add(vServerShape, preserveMembers)
-                    vServerShape.Text = "FEPRC" & Environment.NewLine & comp.ToUpper
+                    vServerShape.Text = "FEPRC" & Environment.NewLine & FepRcServer.ToUpper
 
                     'Add Connectors to each
                     vConnectorMaster = vStencil.Masters("Dynamic Connector")
@@ -178,15 +178,15 @@ Partial Public Class frmConnect
         Try
             'Need to change the page layout and setup
             vPage = vDoc.Pages.Item(1)
-            ' Each row of layoutArray holds four values for the current index1, applied to the
+            ' Each row of layoutArray holds four values for the current layoutIndex, applied to the
             ' page layout and routing settings in this order.
-            SetPageLayoutAndRouting(vPage, 8, layoutArray(index1, 0))
-            SetPageLayoutAndRouting(vPage, 10, layoutArray(index1, 1))
-            SetPageLayoutAndRouting(vPage, 9, layoutArray(index1, 2))
-            If index1 = layoutArray.GetLength(0) - 1 Then
-                SetPageLayoutAndRouting(vPage, 1, layoutArray(index1, 3))
+            SetPageLayoutAndRouting(vPage, 8, layoutArray(layoutIndex, 0))
+            SetPageLayoutAndRouting(vPage, 10, layoutArray(layoutIndex, 1))
+            SetPageLayoutAndRouting(vPage, 9, layoutArray(layoutIndex, 2))
+            If layoutIndex = layoutArray.GetLength(0) - 1 Then
+                SetPageLayoutAndRouting(vPage, 1, layoutArray(layoutIndex, 3))
             Else
-                SetPageLayoutAndRouting(vPage, 29, layoutArray(index1, 3))
+                SetPageLayoutAndRouting(vPage, 29, layoutArray(layoutIndex, 3))
             End If
 
             'Force the layout 

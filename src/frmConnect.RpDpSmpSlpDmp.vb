@@ -46,8 +46,8 @@ Partial Public Class frmConnect
                 Trace.WriteLine("   Searching for RP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for RP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 strRPQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & EscapeWqlString(SiteCode) & "' AND RoleName='SMS Reporting Point'"
-                Dim queryResults2 As IResultObject = connection.QueryProcessor.ExecuteQuery(strRPQuery)
-                For Each resource As IResultObject In queryResults2
+                Dim queryResults As IResultObject = connection.QueryProcessor.ExecuteQuery(strRPQuery)
+                For Each resource As IResultObject In queryResults
                     strRPType = resource("ResourceType").StringValue.ToString
                     strRPSiteCode = resource("SiteCode").StringValue.ToString
                     strRPName = resource("ServerName").StringValue.ToString
@@ -139,8 +139,8 @@ Partial Public Class frmConnect
                 ListBox1.Items.Add("   Searching for DP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 If SiteVersion = "SMS 2003" Then
                     strDPQuery = "SELECT * FROM SMS_SystemResourceList WHERE RoleName='SMS Distribution Point' AND SiteCode='" & EscapeWqlString(SiteCode) & "'"
-                    Dim queryResults2 As IResultObject = connection.QueryProcessor.ExecuteQuery(strDPQuery)
-                    For Each resource As IResultObject In queryResults2
+                    Dim queryResults As IResultObject = connection.QueryProcessor.ExecuteQuery(strDPQuery)
+                    For Each resource As IResultObject In queryResults
                         strDPNALPath = resource("NALPath").StringValue.ToString
                         strDPName = resource("ServerName").StringValue.ToString
 
@@ -189,8 +189,8 @@ JustContinue:
                     ' is not 0 or ResourceType is not Windows NT Server. The SMS 2003 query keeps
                     ' all distribution point rows for the site.
                     strDPQuery = "SELECT * FROM SMS_SystemResourceList WHERE RoleName='SMS Distribution Point' AND SiteCode='" & EscapeWqlString(SiteCode) & "' AND IsPeerDP='0' AND ResourceType='Windows NT Server'"
-                    Dim queryResults2 As IResultObject = connection.QueryProcessor.ExecuteQuery(strDPQuery)
-                    For Each resource As IResultObject In queryResults2
+                    Dim queryResults As IResultObject = connection.QueryProcessor.ExecuteQuery(strDPQuery)
+                    For Each resource As IResultObject In queryResults
                         strDPNALPath = resource("NALPath").StringValue.ToString
                         strDPName = resource("ServerName").StringValue.ToString
 
@@ -265,8 +265,8 @@ JustContinue1:
                 Trace.WriteLine("   Searching for SMP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for SMP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 strSMPQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & EscapeWqlString(SiteCode) & "' AND RoleName='SMS State Migration Point'"
-                Dim queryResults2 As IResultObject = connection.QueryProcessor.ExecuteQuery(strSMPQuery)
-                For Each resource As IResultObject In queryResults2
+                Dim queryResults As IResultObject = connection.QueryProcessor.ExecuteQuery(strSMPQuery)
+                For Each resource As IResultObject In queryResults
                     strSMPType = resource("ResourceType").StringValue.ToString
                     strSMPSiteCode = resource("SiteCode").StringValue.ToString
                     strSMPName = resource("ServerName").StringValue.ToString
@@ -330,8 +330,8 @@ JustContinue1:
                 Trace.WriteLine("   Searching for SLP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for SLP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 strSLPQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & EscapeWqlString(SiteCode) & "' AND RoleName='SMS Server Locator Point'"
-                Dim queryResults2 As IResultObject = connection.QueryProcessor.ExecuteQuery(strSLPQuery)
-                For Each resource As IResultObject In queryResults2
+                Dim queryResults As IResultObject = connection.QueryProcessor.ExecuteQuery(strSLPQuery)
+                For Each resource As IResultObject In queryResults
                     strSLPType = resource("ResourceType").StringValue.ToString
                     strSLPSiteCode = resource("SiteCode").StringValue.ToString
                     strSLPName = resource("ServerName").StringValue.ToString
@@ -392,8 +392,8 @@ JustContinue1:
                 Trace.WriteLine("   Searching for DMP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for DMP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 strDMPQuery = "SELECT * FROM sms_systemresourcelist WHERE SiteCode='" & EscapeWqlString(SiteCode) & "' AND RoleName='SMS Device Management Point'"
-                Dim queryResults2 As IResultObject = connection.QueryProcessor.ExecuteQuery(strDMPQuery)
-                For Each resource As IResultObject In queryResults2
+                Dim queryResults As IResultObject = connection.QueryProcessor.ExecuteQuery(strDMPQuery)
+                For Each resource As IResultObject In queryResults
                     strDMPType = resource("ResourceType").StringValue.ToString
                     strDMPSiteCode = resource("SiteCode").StringValue.ToString
                     strDMPName = resource("ServerName").StringValue.ToString

@@ -114,7 +114,7 @@ Partial Public Class frmConnect
     Public preserveMembers As Short = 0
     Public SiteCount As Integer = 0
     Public UserCount As Integer = 0
-    Public index1 As Short = 0
+    Public layoutIndex As Short = 0
     Public dWidth As Double = 0
     Public dHeight As Double = 0
     ''' <summary>
@@ -122,12 +122,12 @@ Partial Public Class frmConnect
     ''' </summary>
     Public connection As WqlQueryEngine.WqlConnectionManager = Nothing
     ''' <summary>
-    ''' These two start as Nothing but SiteCode3 starts as "". VB's = treats Nothing and "" as
+    ''' These two start as Nothing but TopSiteCode starts as "". VB's = treats Nothing and "" as
     ''' equal, but calling a member such as Length on Nothing throws.
     ''' </summary>
     Public strSiteVersion As String = Nothing
     Public FirstSite As String = Nothing
-    Public SiteCode3 As String = ""
+    Public TopSiteCode As String = ""
 
     ''' <summary>
     ''' The stencil must sit beside the executable and be named after the product, with a .vss
