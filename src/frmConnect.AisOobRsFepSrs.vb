@@ -19,16 +19,12 @@ Partial Public Class frmConnect
                 ' the page; otherwise this throws and no AIS shapes are drawn.
                 vLayer = vExistingLayers.ItemU("AIS")
 
-                Dim query, qSite As String
+                Dim query As String
                 query = Nothing
-                Dim searcher As ManagementObjectSearcher = Nothing
-                Dim collection As ManagementObject = Nothing
                 Dim ResourceType As String = Nothing
                 Dim SiteCodeCheck As String = Nothing
                 Dim ServerName As String = Nothing
                 Dim RoleName As String = Nothing
-                Dim FepSrsServer As String = Nothing
-                Dim result As IResultObject
 
                 ' Exit Try leaves without logging, so SMS 2003 sites appear in neither the list
                 ' nor the trace.
@@ -116,16 +112,12 @@ Partial Public Class frmConnect
                 ' Catch.
                 vLayer = vExistingLayers.ItemU("OOB")
 
-                Dim query, qSite As String
+                Dim query As String
                 query = Nothing
-                Dim searcher As ManagementObjectSearcher = Nothing
-                Dim collection As ManagementObject = Nothing
                 Dim ResourceType As String = Nothing
                 Dim SiteCodeCheck As String = Nothing
                 Dim ServerName As String = Nothing
                 Dim RoleName As String = Nothing
-                Dim FepSrsServer As String = Nothing
-                Dim result As IResultObject
 
                 If SiteVersion = "SMS 2003" Then Exit Try
                 'Retrieve the resources of interest.
@@ -188,16 +180,12 @@ Partial Public Class frmConnect
             If CheckRS.Checked = True Then
                 vLayer = vExistingLayers.ItemU("RS")
 
-                Dim query, qSite As String
+                Dim query As String
                 query = Nothing
-                Dim searcher As ManagementObjectSearcher = Nothing
-                Dim collection As ManagementObject = Nothing
                 Dim ResourceType As String = Nothing
                 Dim SiteCodeCheck As String = Nothing
                 Dim ServerName As String = Nothing
                 Dim RoleName As String = Nothing
-                Dim FepSrsServer As String = Nothing
-                Dim result As IResultObject
 
                 If SiteVersion = "SMS 2003" Then Exit Try
                 'Retrieve the resources of interest.
@@ -258,15 +246,6 @@ Partial Public Class frmConnect
             If CheckFEPSRS.Checked = True Then
                 vLayer = vExistingLayers.ItemU("FEPSRS")
 
-                Dim query, qSite As String
-                query = Nothing
-                Dim searcher As ManagementObjectSearcher = Nothing
-                Dim collection As ManagementObject = Nothing
-                Dim ResourceType As String = Nothing
-                Dim SiteCodeCheck As String = Nothing
-                Dim ServerName As String = Nothing
-                Dim RoleName As String = Nothing
-                Dim namedValueDictionary As SmsNamedValuesDictionary = New SmsNamedValuesDictionary()
                 Dim result As IResultObject = Nothing
                 Dim FepSrsServer As String = Nothing
 

@@ -17,14 +17,10 @@ Partial Public Class frmConnect
 
 
         Dim SMS_SiteResults As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
-        Dim SMS_SiteQuery As System.Management.ManagementObjectSearcher
-        Dim SMS_SiteObj As System.Management.ManagementObject
         Dim CompType As String
-        Dim CompDesc As String
         Dim CompFQDN As String
         Dim CompSiteCode As String
         Dim CompRole As String
-        Dim CompName As String
         Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
@@ -36,14 +32,10 @@ Partial Public Class frmConnect
                 vLayer = vExistingLayers.ItemU("CAP")
 
                 WMIQuery = vbNullString
-                SMS_SiteQuery = Nothing
-                SMS_SiteObj = Nothing
                 CompType = vbNullString
                 CompSiteCode = vbNullString
                 CompRole = vbNullString
-                CompDesc = vbNullString
                 CompFQDN = vbNullString
-                CompName = vbNullString
 
                 Trace.WriteLine("   Searching for CAP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for CAP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
@@ -139,28 +131,20 @@ Partial Public Class frmConnect
 
 
         Dim SMS_SiteResults As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
-        Dim SMS_SiteQuery As System.Management.ManagementObjectSearcher
-        Dim SMS_SiteObj As System.Management.ManagementObject
         Dim CompType As String
-        Dim CompDesc As String
         Dim CompFQDN As String
         Dim CompSiteCode As String
         Dim CompRole As String
-        Dim CompName As String
         Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
         Try
 
             WMIQuery = vbNullString
-            SMS_SiteQuery = Nothing
-            SMS_SiteObj = Nothing
             CompType = vbNullString
             CompSiteCode = vbNullString
             CompRole = vbNullString
-            CompDesc = vbNullString
             CompFQDN = vbNullString
-            CompName = vbNullString
 
 
             If CheckBDP.Checked = True Then
@@ -240,28 +224,20 @@ Partial Public Class frmConnect
 
 
         Dim SMS_SiteResults As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
-        Dim SMS_SiteQuery As System.Management.ManagementObjectSearcher
-        Dim SMS_SiteObj As System.Management.ManagementObject
         Dim CompType As String
-        Dim CompDesc As String
         Dim CompFQDN As String
         Dim CompSiteCode As String
         Dim CompRole As String
-        Dim CompName As String
         Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
         Try
 
             WMIQuery = vbNullString
-            SMS_SiteQuery = Nothing
-            SMS_SiteObj = Nothing
             CompType = vbNullString
             CompSiteCode = vbNullString
             CompRole = vbNullString
-            CompDesc = vbNullString
             CompFQDN = vbNullString
-            CompName = vbNullString
 
             If CheckSHV.Checked = True Then
                 vLayer = vExistingLayers.ItemU("SHV")
@@ -336,28 +312,20 @@ Partial Public Class frmConnect
 
 
         Dim SMS_SiteResults As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
-        Dim SMS_SiteQuery As System.Management.ManagementObjectSearcher
-        Dim SMS_SiteObj As System.Management.ManagementObject
         Dim CompType As String
-        Dim CompDesc As String
         Dim CompFQDN As String
         Dim CompSiteCode As String
         Dim CompRole As String
-        Dim CompName As String
         Dim WMIQuery As String
         Dim Result As Microsoft.ConfigurationManagement.ManagementProvider.IResultObject
 
         Try
 
             WMIQuery = vbNullString
-            SMS_SiteQuery = Nothing
-            SMS_SiteObj = Nothing
             CompType = vbNullString
             CompSiteCode = vbNullString
             CompRole = vbNullString
-            CompDesc = vbNullString
             CompFQDN = vbNullString
-            CompName = vbNullString
 
             If CheckPSP.Checked = True Then
                 vLayer = vExistingLayers.ItemU("PSP")

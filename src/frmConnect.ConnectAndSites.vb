@@ -217,9 +217,6 @@ Partial Public Class frmConnect
             Dim SiteName As String = Nothing
             Dim SiteVersion As String = Nothing
 
-            Dim ComputerSystem As ManagementObjectSearcher = Nothing
-            Dim ComputerObject As ManagementObject = Nothing
-            Dim strUserCount As String = Nothing
             Dim strSiteVersion As String = Nothing
 
             ' Escapes the parent code for a WQL string literal. Backslashes must be doubled before

@@ -89,15 +89,12 @@ Partial Public Class frmConnect
                 TopSiteCode = topSite("SiteCode").StringValue.ToString()
                 FirstSite = TopSiteCode
             Next
-            Dim strSiteCode, strSiteParentSiteCode, strSiteServerName, strSiteSiteName, strSiteReportingSiteCode As String
+            Dim strSiteCode, strSiteServerName, strSiteSiteName, strSiteReportingSiteCode As String
             ' This local shadows the field of the same name. The local holds the raw version from
             ' the site, and Me.strSiteVersion holds the display label that the master choice
             ' compares against.
             Dim strSiteVersion As String
             strSiteCode = Nothing
-            strSiteParentSiteCode = Nothing
-            Dim searcher As System.Management.ManagementObjectSearcher = Nothing
-            Dim instance As System.Management.ManagementObject = Nothing
 
             Dim intSiteType As Integer
             strSiteServerName = Nothing

@@ -1,5 +1,4 @@
 Imports System.Management
-Imports AdminUI.WqlQueryEngine
 Imports Microsoft.ConfigurationManagement.ManagementProvider
 Imports Microsoft.ConfigurationManagement.ManagementProvider.WqlQueryEngine
 Imports Microsoft.Office.Interop
@@ -12,18 +11,6 @@ Partial Public Class frmConnect
         Try
             If CheckFEPDW.Checked = True Then
                 vLayer = vExistingLayers.ItemU("FEPDW")
-
-                Dim Name As String = Nothing
-                Dim objMOS_OS As ManagementObjectSearcher = Nothing
-                Dim objMO_OS As ManagementObject = Nothing
-                Dim Caption As String = Nothing
-                Dim ServicePack As String = Nothing
-                Dim Computer As String = Nothing
-                Dim ProtocolFilename As String = Nothing
-                Dim TextView_List As String
-                Dim TextView_All As String
-
-                Dim SmsProviderObj As New SmsNamedValuesDictionary
 
                 Dim resultObject As IResultObject = Nothing
                 Dim FepDwServer As String = Nothing
@@ -92,18 +79,6 @@ Partial Public Class frmConnect
                 ' master.
                 vLayer = vExistingLayers.ItemU("FEPRC")
 
-                Dim Name As String = Nothing
-                Dim objMOS_OS As ManagementObjectSearcher = Nothing
-                Dim objMO_OS As ManagementObject = Nothing
-                Dim Caption As String = Nothing
-                Dim ServicePack As String = Nothing
-                Dim Computer As String = Nothing
-                Dim ProtocolFilename As String = Nothing
-                Dim TextView_List As String
-                Dim TextView_All As String
-
-                Dim SmsProviderObj As New SmsNamedValuesDictionary
-
                 Dim resultObject As IResultObject = Nothing
                 Dim FepRcServer As String = Nothing
                 If SiteVersion = "SMS 2003" Then Return
@@ -157,7 +132,6 @@ Partial Public Class frmConnect
     ''' </summary>
     Public Sub ShellAndWait(ByVal FileName As String, ByVal Arguments As String, ByVal WorkingDirectory As String)
         Try
-            Dim strOutput As String = ""
             Dim p As New Process
             p.StartInfo.FileName = FileName
             p.StartInfo.Arguments = Arguments

@@ -35,9 +35,6 @@ Partial Public Class frmConnect
                 ' an error here. The Catch then reports it and no query is made.
                 vLayer = vExistingLayers.ItemU("RP")
                 Dim strRPQuery As String = Nothing
-                Dim objRPSearcher As ManagementObjectSearcher = Nothing
-                Dim objRPEnum As ManagementObject = Nothing
-                Dim strPrevRP As String = Nothing
                 Dim strRPType As String = Nothing
                 Dim strRPName As String = Nothing
                 Dim strRPRole As String = Nothing
@@ -128,8 +125,6 @@ Partial Public Class frmConnect
                 ' See if there is a 2nd or 3rd Distribution Point for the same site. We will not draw the icons again.
                 Dim strDPQuery As String = Nothing
                 Dim nComp As Integer = 0
-                Dim objDPSearcher As ManagementObjectSearcher = Nothing
-                Dim objDPEnum As ManagementObject = Nothing
                 Dim strPrevDP As String = Nothing
                 Dim strDPType As String = Nothing
                 Dim strDPName As String = Nothing
@@ -254,9 +249,6 @@ JustContinue1:
                 If SiteVersion = "SMS 2003" Then Exit Sub
                 vLayer = vExistingLayers.ItemU("SMP")
                 Dim strSMPQuery As String = Nothing
-                Dim objSMPSearcher As ManagementObjectSearcher = Nothing
-                Dim objSMPEnum As ManagementObject = Nothing
-                Dim strPrevSMP As String = Nothing
                 Dim strSMPType As String = Nothing
                 Dim strSMPName As String = Nothing
                 Dim strSMPRole As String = Nothing
@@ -319,9 +311,6 @@ JustContinue1:
             If CheckSLP.Checked Then
                 vLayer = vExistingLayers.ItemU("SLP")
                 Dim strSLPQuery As String = Nothing
-                Dim objSLPSearcher As ManagementObjectSearcher = Nothing
-                Dim objSLPEnum As ManagementObject = Nothing
-                Dim strPrevSLP As String = Nothing
                 Dim strSLPType As String = Nothing
                 Dim strSLPName As String = Nothing
                 Dim strSLPRole As String = Nothing

@@ -24,15 +24,10 @@ Partial Public Class frmConnect
                 vLayer = vExistingLayers.Item("SQL")
 
                 Dim strWQL As String = Nothing
-                Dim objSearcher As System.Management.ManagementObjectSearcher = Nothing
-                Dim objItem As System.Management.ManagementObject = Nothing
                 Dim strResourceType As String = Nothing
-                Dim strResourceID As String = Nothing
-                Dim strNetworkOSPath As String = Nothing
                 Dim strServerName As String = Nothing
                 Dim strSiteCode As String = Nothing
                 Dim strRoleName As String = Nothing
-                Dim strClusterActiveNode As String = Nothing
 
                 Trace.WriteLine("   Searching for SQL : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for SQL : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
@@ -141,15 +136,10 @@ Partial Public Class frmConnect
 
                 'Get a list of MP servers
                 Dim strWQL As String = Nothing
-                Dim objSearcher As System.Management.ManagementObjectSearcher = Nothing
-                Dim objItem As System.Management.ManagementObject = Nothing
                 Dim strResourceType As String = Nothing
-                Dim strResourceID As String = Nothing
-                Dim strNetworkOSPath As String = Nothing
                 Dim strServerName As String = Nothing
                 Dim strSiteCode As String = Nothing
                 Dim strRoleName As String = Nothing
-                Dim strClusterActiveNode As String = Nothing
 
                 Trace.WriteLine("   Searching for MP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
                 ListBox1.Items.Add("   Searching for MP : " & SiteServer.ToUpper & ": " & My.Computer.Clock.LocalTime)
@@ -243,15 +233,10 @@ Partial Public Class frmConnect
                     vLayer = vExistingLayers.Item("FSP")
 
                     Dim strWQL As String = Nothing
-                    Dim objSearcher As System.Management.ManagementObjectSearcher = Nothing
-                    Dim objItem As System.Management.ManagementObject = Nothing
                     Dim strResourceType As String = Nothing
-                    Dim strResourceID As String = Nothing
-                    Dim strNetworkOSPath As String = Nothing
                     Dim strServerName As String = Nothing
                     Dim strSiteCode As String = Nothing
                     Dim strRoleName As String = Nothing
-                    Dim strClusterActiveNode As String = Nothing
 
                     If strSiteVersion = "SMS 2003" Then
 
@@ -350,15 +335,10 @@ Partial Public Class frmConnect
                     vLayer = vExistingLayers.Item("SUP")
 
                     Dim strWQL As String = Nothing
-                    Dim objSearcher As System.Management.ManagementObjectSearcher = Nothing
-                    Dim objItem As System.Management.ManagementObject = Nothing
                     Dim strResourceType As String = Nothing
-                    Dim strResourceID As String = Nothing
-                    Dim strNetworkOSPath As String = Nothing
                     Dim strServerName As String = Nothing
                     Dim strSiteCode As String = Nothing
                     Dim strRoleName As String = Nothing
-                    Dim strClusterActiveNode As String = Nothing
 
                     If strSiteVersion = "SMS 2003" Then
 

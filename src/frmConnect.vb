@@ -144,7 +144,7 @@ Partial Public Class frmConnect
     ''' name. Parts are not zero-padded (9:05:07 becomes 9-5-7), and hyphens are used because colons
     ''' are not allowed in Windows file names.
     ''' </summary>
-    Public FILENAME As String = Application.ProductName.ToString & "_" & Now.Month.ToString & "_" & Now.Day.ToString & "_" & Now.Year.ToString & "_" & Now.Hour.ToString & "-" & Now.Minute.ToString & "-" & Now.Second.ToString & ".vsd"
+    Public FILENAME As String = Application.ProductName & "_" & Now.Month.ToString & "_" & Now.Day.ToString & "_" & Now.Year.ToString & "_" & Now.Hour.ToString & "-" & Now.Minute.ToString & "-" & Now.Second.ToString & ".vsd"
     Public SAVEFILENAME As String = ""
     Public SAVEFILELOCATION As String = ""
 

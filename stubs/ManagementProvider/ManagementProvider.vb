@@ -56,10 +56,6 @@ Namespace Microsoft.ConfigurationManagement.ManagementProvider
         End Function
     End Class
 
-    Public Class SmsNamedValuesDictionary
-        Inherits Dictionary(Of String, Object)
-    End Class
-
 End Namespace
 
 Namespace Microsoft.ConfigurationManagement.ManagementProvider.WqlQueryEngine
