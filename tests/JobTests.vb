@@ -1,4 +1,4 @@
-''' <summary>One test for each job of shared/JOBS.md, through the window as a user runs it.</summary>
+''' <summary>One test for each of the program's jobs, through the window as a user runs it.</summary>
 Public Class JobTests
 
     Private Const Sccm2007 As String = "4.00.6487.2000"
